@@ -6,7 +6,7 @@ Module Module1
 
     Sub Main()
 
-        Dim o_xmlhttp As New myCom.ServerXMLHTTP60
+        Dim o_xmlhttp As New MSXML2.ServerXMLHTTP60
 
         ' All four timeouts are milliseconds, so 60000 gives 60 seconds each.
         Dim ms, mo, mr, ma As Integer

@@ -1,7 +1,7 @@
 ' Stand-in for MSXML 6.0's COM class ServerXMLHTTP60.
 Imports System.Net.Http
 
-Namespace myCom
+Namespace MSXML2
 
     Public Class ServerXMLHTTP60
 
